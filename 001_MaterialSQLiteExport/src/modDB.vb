@@ -2,29 +2,7 @@ Imports System.Data.OleDb
 Imports MySql.Data.MySqlClient
 Imports System.Data.SqlClient
 
-Module modDB
-
-    ''' <summary>
-    ''' On success, both ByRef outputs are set and the connection is left closed. The caller must
-    ''' open it and dispose of both. On failure, the result is False and the outputs may be unset.
-    ''' </summary>
-    Public Function GetNewConnCMD(ByRef retConn As MySqlConnection, ByRef retCmd As MySqlCommand, sDatabase As String, sSQL As String) As Boolean
-        Dim ret As Boolean
-        Try
-
-            Dim connString = cEinst.GetConnStr(sDatabase)
-
-            retConn = New MySqlConnection(connString)
-            retCmd = New MySqlCommand(sSQL, retConn)
-            ret = True
-
-        Catch ex As Exception
-            WriteErrorLog(ex.Message & " " & ex.StackTrace)
-            cWSLog.WriteLog("", "Function Open_Conn_CMD", "", 1, ex.Message, ex.StackTrace)
-        End Try
-
-        Return ret
-    End Function
+Partial Module modDB
 
 
 #Region "Connections"
@@ -90,22 +68,6 @@ Module modDB
             Dim database = GetDBByTable_Access(table)
             Dim connString = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & database
             Ret = New OleDbConnection(connString)
-        Catch ex As Exception
-            WriteErrorLog(ex.Message & " " & ex.StackTrace)
-            cWSLog.WriteLog("", rIDENT, "", 1, ex.Message, ex.StackTrace)
-        End Try
-
-        Return Ret
-    End Function
-
-    Public Function GetSQLiteConn() As System.Data.SQLite.SQLiteConnection
-        Dim rIDENT As String = "Function modDB.GetSQLiteConn "
-        Dim Ret As System.Data.SQLite.SQLiteConnection = Nothing
-        Try
-            ' The connection points at the export target file and is returned unopened. The caller
-            ' opens and disposes of it.
-            Dim connString As String = "Data Source=" & cEinst.ExpSQLiteDB & ";"
-            Ret = New System.Data.SQLite.SQLiteConnection(connString)
         Catch ex As Exception
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
             cWSLog.WriteLog("", rIDENT, "", 1, ex.Message, ex.StackTrace)
@@ -380,75 +342,6 @@ Module modDB
 #Region "Tabellenfelder"
 
 
-    ''' <summary>
-    ''' The col_* helpers swallow every error, including a missing column, and return the type's
-    ''' default: 0, False, "" or Date.MinValue for dates.
-    ''' </summary>
-    Public Function col_int(row As DataRow, sCol As String) As Integer
-        Dim ret As Integer = 0
-        Try
-            ret = c_int(row(sCol))
-        Catch ex As Exception
-
-        End Try
-        Return ret
-    End Function
-    Public Function col_lng(row As DataRow, sCol As String) As Long
-        Dim ret As Integer = 0
-        Try
-            ret = c_lng(row(sCol))
-        Catch ex As Exception
-
-        End Try
-        Return ret
-    End Function
-    Public Function col_bool(row As DataRow, sCol As String) As Boolean
-        Dim ret As Boolean = False
-        Try
-            ret = c_bool(row(sCol))
-        Catch ex As Exception
-
-        End Try
-        Return ret
-    End Function
-    Public Function col_Str(row As DataRow, sCol As String) As String
-        Dim ret As String = ""
-        Try
-            ret = c_str(row(sCol))
-        Catch ex As Exception
-
-        End Try
-        Return ret
-    End Function
-    Public Function col_dbl(row As DataRow, sCol As String) As Double
-        Dim ret As Double = 0
-        Try
-            ret = c_dbl(row(sCol))
-        Catch ex As Exception
-
-        End Try
-        Return ret
-    End Function
-    Public Function col_date(row As DataRow, sCol As String) As Date
-        Dim ret As Date
-        Try
-            ret = c_Date(row(sCol))
-        Catch ex As Exception
-
-        End Try
-        Return ret
-    End Function
-
-    Public Function col_int(dr As MySqlDataReader, sCol As String) As Integer
-        Dim ret As Integer = 0
-        Try
-            ret = c_int(dr(sCol))
-        Catch ex As Exception
-
-        End Try
-        Return ret
-    End Function
-
     Public Function col_int(dr As OleDbDataReader, sCol As String) As Integer
         Dim ret As Integer = 0
         Try
@@ -459,24 +352,6 @@ Module modDB
         Return ret
     End Function
 
-    Public Function col_lng(dr As MySqlDataReader, sCol As String) As Long
-        Dim ret As Integer = 0
-        Try
-            ret = c_lng(dr(sCol))
-        Catch ex As Exception
-
-        End Try
-        Return ret
-    End Function
-    Public Function col_bool(dr As MySqlDataReader, sCol As String) As Boolean
-        Dim ret As Boolean = False
-        Try
-            ret = c_bool(dr(sCol))
-        Catch ex As Exception
-
-        End Try
-        Return ret
-    End Function
     Public Function col_bool(dr As OleDbDataReader, sCol As String) As Boolean
         Dim ret As Boolean = False
         Try
@@ -486,19 +361,6 @@ Module modDB
         End Try
         Return ret
     End Function
-    Public Function col_Str(dr As MySqlDataReader, sCol As String, Optional iLen As Integer = 0) As String
-        Dim ret As String = ""
-        Try
-            ret = c_str(dr(sCol))
-            ' iLen caps the length, and 0 or a negative value keeps the full text. With iLen = 3,
-            ' "Schraube" becomes "Sch".
-            If iLen > 0 Then ret = Left(ret, iLen)
-        Catch ex As Exception
-
-        End Try
-        Return ret
-    End Function
-
     Public Function col_Str(dr As OleDbDataReader, sCol As String, Optional iLen As Integer = 0) As String
         Dim ret As String = ""
         Try
@@ -509,30 +371,10 @@ Module modDB
         End Try
         Return ret
     End Function
-    Public Function col_dbl(dr As MySqlDataReader, sCol As String) As Double
-        Dim ret As Double = 0
-        Try
-            ret = c_dbl(dr(sCol))
-        Catch ex As Exception
-
-        End Try
-        Return ret
-    End Function
-
     Public Function col_dbl(dr As OleDbDataReader, sCol As String) As Double
         Dim ret As Double = 0
         Try
             ret = c_dbl(dr(sCol))
-        Catch ex As Exception
-
-        End Try
-        Return ret
-    End Function
-
-    Public Function col_date(dr As MySqlDataReader, sCol As String) As Date
-        Dim ret As Date
-        Try
-            ret = c_Date(dr(sCol))
         Catch ex As Exception
 
         End Try
@@ -546,25 +388,6 @@ Module modDB
         Catch ex As Exception
 
         End Try
-        Return ret
-    End Function
-
-    ''' <summary>
-    ''' Returns False for Nothing as well as for a table with no rows, so callers can skip a
-    ''' separate null check.
-    ''' </summary>
-    Public Function DT_HasRows(ByRef dt As DataTable) As Boolean
-        Dim ret As Boolean = False
-        Try
-            If Not dt Is Nothing Then
-                If dt.Rows.Count > 0 Then
-                    ret = True
-                End If
-            End If
-        Catch ex As Exception
-
-        End Try
-
         Return ret
     End Function
 

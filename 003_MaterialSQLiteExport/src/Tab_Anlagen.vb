@@ -1,7 +1,7 @@
 Imports MySql.Data.MySqlClient
 
 
-Public Class Tab_Anlagen
+Partial Public Class Tab_Anlagen
     ''' <summary>
     ''' AnlCount also sizes Anl and drives every 1-to-AnlCount loop, but the column lists in the
     ''' SQL name Anl01 to Anl60 literally. Changing it means changing those lists too. Raising
@@ -19,7 +19,6 @@ Public Class Tab_Anlagen
     Public Property NoMatch As Boolean = False
     Public Property AnlID As Integer = 0
     Public Property ObjID As Integer = 0
-    Public Property GUID As String = ""
     Public Property AnlTypeID As Integer = 0
     Public Property Hinweis As String = ""
     Public Property LetzteWartung As Date

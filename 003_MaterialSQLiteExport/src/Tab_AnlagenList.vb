@@ -1,4 +1,4 @@
-Public Class Tab_AnlagenList
+Partial Public Class Tab_AnlagenList
     Public Property OK As Boolean = False
     Public Property items As List(Of Tab_Anlagen)
 
@@ -44,45 +44,5 @@ Public Class Tab_AnlagenList
         Return bRet
     End Function
 
-    ''' <summary>
-    ''' The query must return every column read below, including Anl01 to Anl60. A missing
-    ''' column throws midway, and items then keeps the rows added before it.
-    ''' </summary>
-    Public Function Fill_U(ByVal SQL As String) As Boolean
-        Const csFunc As String = "Function Tab_AnlagenList.Fill_U " & Nix
-        Dim bRet As Boolean = False
-        Try
-            Dim TabTmp As New DataTable
-            If DT_FromSQL(TabTmp, SQL, "Anlagen", "Anlagen") = True Then
-                Dim tRow As Object
-                Dim T As Tab_Anlagen
-
-                For Each tRow In TabTmp.Rows
-                    ' The parameterless constructor is used, so no extra database read happens
-                    ' per row.
-                    T = New Tab_Anlagen
-
-                    T.AnlID = c_int(tRow("AnlID"))
-                    T.ObjID = c_int(tRow("ObjID"))
-                    T.GUID = c_str(tRow("GUID"))
-                    T.AnlTypeID = c_int(tRow("AnlTypeID"))
-                    T.Hinweis = c_str(tRow("Hinweis"))
-                    T.LetzteWartung = c_Date(tRow("LetzteWartung"))
-                    T.Spezielles = c_str(tRow("Spezielles"))
-                    For i = 1 To T.AnlCount
-                        T.Anl(i) = c_str(tRow("Anl" & Format(i, "00")))
-                    Next
-                    items.Add(T)
-                Next
-
-                bRet = True
-            End If
-        Catch ex As Exception
-            WriteErrorLog(ex.Message & " " & ex.StackTrace)
-            Call cWSLog.WriteLog(Nix, csFunc, , 1, ex.Message, ex.StackTrace)
-        End Try
-
-        Return bRet
-    End Function
 
 End Class

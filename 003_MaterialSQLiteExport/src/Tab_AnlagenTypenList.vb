@@ -4,7 +4,7 @@ Option Explicit On
 ''' Loads AnlagenTypen rows into items. Errors are logged and never rethrown, so callers get an
 ''' empty or partial list rather than an exception.
 ''' </summary>
-Public Class Tab_AnlagenTypenList
+Partial Public Class Tab_AnlagenTypenList
     Public Property OK As Boolean
     Public Property items As List(Of Tab_AnlagenTypen)
 

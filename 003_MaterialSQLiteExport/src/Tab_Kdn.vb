@@ -1,4 +1,4 @@
-Public Class Tab_Kdn
+Partial Public Class Tab_Kdn
     Public Property EOF As Boolean = False
     ''' <summary>
     ''' insert, update and Get_Count use this name, while Read always queries Kdn.
@@ -31,19 +31,6 @@ Public Class Tab_Kdn
 
     Sub New()
 
-    End Sub
-
-    Sub New(ByVal _Nr As Integer)
-        Dim LogProcedure As String = "Sub Tab_Kdn.new " & _Nr
-        Try
-            Nr = _Nr
-            ' Read catches its own errors, so construction never fails on a bad or missing row.
-            ' Check NoMatch afterwards.
-            Read(Nr)
-        Catch ex As Exception
-            WriteErrorLog(ex.Message & " " & ex.StackTrace)
-            cWSLog.WriteLog("", LogProcedure, "", 1, ex.Message, ex.StackTrace)
-        End Try
     End Sub
 
     Function Read(ByVal _Nr As Integer) As String

@@ -37,25 +37,6 @@ Partial Module modDB
         Return ret
     End Function
 
-    Public Function GetNewConnByTable(ByVal TableName As String) As MySqlConnection
-        Dim _ConString As String = connection_string_PN_SQL ' PN Basis 
-        Dim PN_Number As Integer = 1
-
-        ' Each call returns a new, unopened connection that the caller must open and dispose.
-        ' Any table name not listed shows a message box and returns Nothing, which callers
-        ' test with IsNothing.
-        Select Case TableName
-            Case "PN_SQL_Geraete", "PN_SQL_Kal", "PN_SQL_TypenMesst"
-                Return New MySqlConnection(connection_string_PN_SQL)
-            Case "Pruefanweisungen"
-                Return New MySqlConnection(connection_string)
-            Case "Pruefprotokolle"
-                Return New MySqlConnection(connection_string)
-            Case Else
-                MsgBox("Es wurde keine Connection gefunden")
-        End Select
-    End Function
-
     ''' <summary>
     ''' Returns the ID of the first matching row, or -1 when nothing matches or any error
     ''' occurs. Errors are swallowed, not logged. Table and field names go into the SQL text as
@@ -150,32 +131,4 @@ Partial Module modDB
         End If
         Return ret
     End Function
-    Public Function col_int(ByVal DR As MySqlDataReader, ByVal Colname As String) As Integer
-        Dim ret As Integer
-        ret = 0
-        If DR.IsDBNull(DR.GetOrdinal(Colname)) = False Then
-            ret = CType(DR.Item(Colname), Integer)
-        End If
-        Return ret
-    End Function
-    Public Function col_Bool(ByVal DR As MySqlDataReader, ByVal Colname As String) As Boolean
-        Dim ret As Boolean
-        ret = False
-        If DR.IsDBNull(DR.GetOrdinal(Colname)) = False Then
-            ret = CType(DR.Item(Colname), Boolean)
-        End If
-        Return ret
-    End Function
-    ''' <summary>
-    ''' A DBNull column yields Nothing, which for Date is DateTime.MinValue.
-    ''' </summary>
-    Public Function col_Date(ByVal DR As MySqlDataReader, ByVal Colname As String) As Date
-        Dim ret As Date
-        ret = Nothing
-        If DR.IsDBNull(DR.GetOrdinal(Colname)) = False Then
-            ret = CType(DR.Item(Colname), Date)
-        End If
-        Return ret
-    End Function
-
 End Module

@@ -2,7 +2,7 @@ Imports System.Data
 Imports MySql.Data.MySqlClient
 Imports System.Data.SQLite
 
-Module modDB
+Partial Module modDB
 
 #Region "Connection Function"
 
@@ -241,31 +241,6 @@ Module modDB
 #End Region
 
 #Region "DataSet / DataTable Functions"
-
-    ''' <summary>
-    ''' Fill opens and closes the closed connection itself, so no Open call is needed. On failure
-    ''' False is returned and DT is left as it was.
-    ''' </summary>
-    Public Function DT_FromSQL(ByRef DT As DataTable, SQL As String, TableName As String, ConnTable As String) As Boolean
-        Dim sMethod As String = "Function modDB.DS_AddTableFromSQL " & SQL
-        Dim bRet As Boolean
-        Try
-            Dim sConnection As MySqlConnection = GetNewConnByTable(ConnTable)
-            If Not IsNothing(sConnection) Then
-                Using (sConnection)
-                    Dim adapter As New MySqlDataAdapter(SQL, sConnection)
-                    Dim DS As New DataSet("Dataset")
-                    adapter.Fill(DS, TableName)
-                    DT = DS.Tables(TableName)
-                    bRet = True
-                End Using
-            End If
-        Catch ex As Exception
-            WriteErrorLog(ex.Message & " " & ex.StackTrace)
-            cWSLog.WriteLog("", sMethod, "", 1, ex.Message, ex.StackTrace)
-        End Try
-        Return bRet
-    End Function
 
     ''' <summary>
     ''' Filling a TableName that already exists in DS adds the rows to that table instead of

@@ -125,7 +125,7 @@ Public Class Ws_Log
     End Function
 
 
-    Function WriteLog(Aktion As String, Zusatzinfo As String, Dateiname As String, isErr As Integer, MeldungKurz As String, MeldungLang As String) As Boolean
+    Function WriteLog(Optional Aktion As String = "", Optional Zusatzinfo As String = "", Optional Dateiname As String = "", Optional isErr As Integer = 0, Optional MeldungKurz As String = "", Optional MeldungLang As String = "") As Boolean
         WriteLog = False
         Try
 
@@ -135,3 +135,103 @@ Public Class Ws_Log
     End Function
 
 End Class
+
+Module modGeneric
+    Public Const Nix As String = ""
+
+    Public Function c_str(ByVal value As Object) As String
+        If IsNothing(value) OrElse IsDBNull(value) Then Return ""
+        Return value.ToString
+    End Function
+
+    Public Function c_int(ByVal value As Object) As Integer
+        If IsNothing(value) OrElse IsDBNull(value) OrElse Not IsNumeric(value) Then Return 0
+        Return CInt(value)
+    End Function
+
+    Public Function c_lng(ByVal value As Object) As Long
+        If IsNothing(value) OrElse IsDBNull(value) OrElse Not IsNumeric(value) Then Return 0
+        Return CLng(value)
+    End Function
+
+    Public Function c_dbl(ByVal value As Object) As Double
+        If IsNothing(value) OrElse IsDBNull(value) OrElse Not IsNumeric(value) Then Return 0
+        Return CDbl(value)
+    End Function
+
+    Public Function c_bool(ByVal value As Object) As Boolean
+        If IsNothing(value) OrElse IsDBNull(value) Then Return False
+        Try
+            Return CBool(value)
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    Public Function c_date(ByVal value As Object) As Date
+        If IsNothing(value) OrElse IsDBNull(value) OrElse Not IsDate(value) Then Return Nothing
+        Return CDate(value)
+    End Function
+
+    Public Function c_left(ByVal text As Object, ByVal n As Integer) As String
+        Return Left(c_str(text), n)
+    End Function
+
+    Public Function c_GUID2Str(ByVal value As Object) As String
+        If TypeOf value Is Byte() Then Return New Guid(CType(value, Byte())).ToString
+        Return c_str(value)
+    End Function
+
+    Public Sub hwMsg_OK(ByVal text As String)
+        MessageBox.Show(text, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
+    End Sub
+
+    ''' <summary>
+    ''' True when the file is gone afterwards, also when it never existed.
+    ''' </summary>
+    Public Function File_Delete(ByVal sPath As String) As Boolean
+        Try
+            If IO.File.Exists(sPath) Then IO.File.Delete(sPath)
+        Catch ex As Exception
+            WriteErrorLog(ex.Message & " " & ex.StackTrace)
+        End Try
+        Return Not IO.File.Exists(sPath)
+    End Function
+
+    ''' <summary>
+    ''' Packs each file under its file name into a new archive; an archive already there is replaced.
+    ''' </summary>
+    Public Function zipCreate(ByVal zipPath As String, ByVal files As List(Of String)) As Boolean
+        Try
+            If File_Delete(zipPath) = False Then Return False
+            Using zip As IO.Compression.ZipArchive = IO.Compression.ZipFile.Open(zipPath, IO.Compression.ZipArchiveMode.Create)
+                For Each sFile In files
+                    IO.Compression.ZipFileExtensions.CreateEntryFromFile(zip, sFile, file_GetFilename(sFile))
+                Next
+            End Using
+            Return True
+        Catch ex As Exception
+            WriteErrorLog(ex.Message & " " & ex.StackTrace)
+            Return False
+        End Try
+    End Function
+
+    Public Function file_GetFilename(ByVal sPath As String) As String
+        Return IO.Path.GetFileName(sPath)
+    End Function
+
+    ''' <summary>
+    ''' The plain text of a long text stored as RTF; any other text comes back unchanged.
+    ''' </summary>
+    Public Function plaintext(ByVal text As String) As String
+        If Not text.StartsWith("{\rtf") Then Return text
+        Using rtb As New RichTextBox
+            rtb.Rtf = text
+            Return rtb.Text
+        End Using
+    End Function
+
+    Public Function ApplicationPath() As String
+        Return IO.Path.GetDirectoryName(System.Reflection.Assembly.GetEntryAssembly().Location)
+    End Function
+End Module

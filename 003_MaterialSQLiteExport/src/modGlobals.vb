@@ -1,9 +1,8 @@
 Module modGlobals
     Public cEinst As New Einst
-    ''' <summary>
-    ''' cWSLog has no initializer and stays Nothing until it is assigned.
-    ''' </summary>
-    Public cWSLog As Ws_Log
+    Public cWSLog As New Ws_Log
+    Public connection_string As String = ""
+    Public connection_string_PN_SQL As String = ""
 
     Public ProBar1_Text As String = String.Empty
     Public ProBar1_Value As Integer = 0
