@@ -232,6 +232,6 @@ Module modGeneric
     End Function
 
     Public Function ApplicationPath() As String
-        Return IO.Path.GetDirectoryName(System.Reflection.Assembly.GetEntryAssembly().Location)
+        Return AppDomain.CurrentDomain.BaseDirectory.TrimEnd("/"c, "\"c)
     End Function
 End Module
