@@ -6,7 +6,7 @@ Imports System.Runtime.InteropServices
 ''' </summary>
 Public Class IniFile
     Protected Declare Ansi Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpSchlüsselName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
-    Protected Declare Ansi Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
+    Protected Declare Ansi Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpString As String, ByVal lpFileName As String) As Integer
     ''' <summary>
     ''' This is bound to WritePrivateProfileStringA. A null key name makes that call remove the
     ''' whole section.
@@ -37,15 +37,15 @@ Public Class IniFile
     End Function
     Public Function WriteValue(ByVal Section As String, ByVal Key As String, ByVal Value As String) As Boolean
         If Path = "" Or Not IO.File.Exists(Path) Then Return False
-        Return WritePrivateProfileString(Section, Key, Value, Path) = 0
+        Return WritePrivateProfileString(Section, Key, Value, Path) <> 0
     End Function
     Public Function RemoveKey(ByVal Section As String, ByVal Key As String) As Boolean
         If Path = "" Or Not IO.File.Exists(Path) Then Return False
-        Return WritePrivateProfileString(Section, Key, vbNullString, Path) = 0
+        Return WritePrivateProfileString(Section, Key, vbNullString, Path) <> 0
     End Function
     Public Function RemoveSection(ByVal Section As String) As Boolean
         If Path = "" Or Not IO.File.Exists(Path) Then Return False
-        Return DeletePrivateProfileSection(Section, Nothing, Nothing, Path) = 0
+        Return DeletePrivateProfileSection(Section, Nothing, Nothing, Path) <> 0
     End Function
     ''' <summary>
     ''' File.Copy throws if TargetPath already exists. Unless JustCopy is set, later calls work on
