@@ -132,11 +132,13 @@ Public Class frmExport
                 ProgressBar1.Style = ProgressBarStyle.Blocks
                 ProgressBar1.Minimum = 0
                 ProgressBar1.Maximum = ArtikelCount
+                ProBar1_Max = ArtikelCount
                 ProgressBar2.Visible = True
                 ProgressBar2.Style = ProgressBarStyle.Blocks
                 ProgressBar2.Minimum = 0
                 ' 50000 is the batch size, the most rows one write pass counts in ProBar2_Value.
                 ProgressBar2.Maximum = 50000
+                ProBar2_Max = 50000
 
                 ' The file and all tables must exist before BackgroundWorker1_Exp starts
                 ' inserting.
@@ -1817,6 +1819,7 @@ Public Class frmExport
                 ' Set here on the UI thread because the tree stage runs on a worker thread and
                 ' only writes the shared progress values.
                 ProgressBar1.Maximum = ArtikelTreeCount
+                ProBar1_Max = ArtikelTreeCount
 
                 BackgroundWorker3.RunWorkerAsync()
 
@@ -1866,6 +1869,7 @@ Public Class frmExport
 
             ProgressBar1.Minimum = 0
             ProgressBar1.Maximum = ArtikelTreeArtikelCount
+            ProBar1_Max = ArtikelTreeArtikelCount
 
 
             BackgroundWorker5.RunWorkerAsync()
@@ -1937,6 +1941,7 @@ Public Class frmExport
                     Else
                         ProgressBar1.Minimum = 0
                         ProgressBar1.Maximum = 100
+                        ProBar1_Max = 100
 
                         BackgroundWorker7_Upload.RunWorkerAsync(zipfile)
                     End If
