@@ -154,8 +154,8 @@ Module DatanormLangtext
                     End If
                 End If
             End If
-            'Wenn der Dimtext leer ist
-            If String.IsNullOrEmpty(Dimtext) Then
+            'Wenn der Dimtext nicht leer ist
+            If Not String.IsNullOrEmpty(Dimtext) Then
                 'Über die Funktion den Dimtext suchen
                 Dimtext = getDNDimText(Dimtext, LfKennz)
             End If
@@ -298,6 +298,7 @@ Module DatanormLangtext
                     v1 = Mid(sDimtext, anf)
                 End If
                 Sa = ""
+                DBText = ""
 
                 Kennz = strLeft(v1, 1)
                 ' Skips the code character and its "|" separator.

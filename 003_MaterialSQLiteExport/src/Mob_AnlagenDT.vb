@@ -66,6 +66,7 @@ Public Class Mob_AnlagenDT
             ' Reached only after every column is set, so a failure while copying leaves the table
             ' without the new row.
             dt.Rows.Add(row)
+            OK = True
         Catch ex As Exception
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
             cWSLog.WriteLog("", prog_Name, "", 1, ex.Message, ex.StackTrace)

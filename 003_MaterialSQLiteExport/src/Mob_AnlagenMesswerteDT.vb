@@ -67,7 +67,7 @@ Public Class Mob_AnlagenMesswerteDT
             ' The row joins the table only after every column is set. An error before this leaves
             ' the table unchanged.
             dt.Rows.Add(r)
-
+            success = True
 
         Catch ex As Exception
             WriteErrorLog(ex.Message & " " & ex.StackTrace)

@@ -100,6 +100,7 @@ Public Class Tab_AnlagenMesswerte
     Public Function insert() As Boolean
 
         Dim Act As String = "Function Tab_AnlagenMesswerte.insert "
+        Dim B_OK As Boolean = False
         Try
 
             Dim cn As MySqlConnection = GetNewConnByTable(TableName)
@@ -135,6 +136,7 @@ Public Class Tab_AnlagenMesswerte
                             cn.Open()
                             Cmd.ExecuteScalar()
                             cn.Close()
+                            B_OK = True
                         Catch ex As Exception
                             If (Not cn.State = ConnectionState.Closed) Then cn.Close()
                             WriteErrorLog(ex.Message & " " & ex.StackTrace)
@@ -150,7 +152,7 @@ Public Class Tab_AnlagenMesswerte
             cWSLog.WriteLog("", Act, "", 1, ex.Message, ex.StackTrace)
         End Try
 
-        Return Not NoMatch
+        Return B_OK
 
     End Function
 

@@ -35,7 +35,8 @@ Public Class Tab_AnlagenMesswerteList
                       "Messw51, Messw52, Messw53, Messw54, Messw55, Messw56, Messw57, Messw58, Messw59, Messw60  FROM AnlagenMesswerte " &
                       " WHERE " & sFilter
 
-            Fill_U(Sql)
+            B_OK = Fill_U(Sql)
+            OK = B_OK
 
 
         Catch ex As Exception

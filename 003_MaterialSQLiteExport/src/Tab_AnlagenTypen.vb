@@ -141,6 +141,7 @@ Public Class Tab_AnlagenTypen
 
     Public Function insert() As Boolean
         Dim Metho_Name As String = "Function Tab_AnlagenTypen.insert "
+        Dim ret As Boolean = False
         Try
             Dim Con As MySqlConnection = GetNewConnByTable(TableName)
             If IsNothing(Con) = False Then
@@ -167,6 +168,7 @@ Public Class Tab_AnlagenTypen
                             ' result is ignored.
                             Cmd.ExecuteScalar()
                             Con.Close()
+                            ret = True
                         Catch ex As Exception
                             ' If Open itself failed, the connection is already closed, so Close
                             ' runs only when it is not.
@@ -182,9 +184,7 @@ Public Class Tab_AnlagenTypen
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
             cWSLog.WriteLog("", Metho_Name, "", 1, ex.Message, ex.StackTrace)
         End Try
-        ' On success this returns Not NoMatch, which is left from the last Read or the initial
-        ' False, not taken from the insert.
-        Return (Not NoMatch)
+        Return ret
     End Function
 
     ''' <summary>

@@ -37,7 +37,8 @@ Partial Public Class Tab_AnlagenTypenList
             ' AnlagenTypen columns.
             If Len(sFilter) Then sSQL &= " WHERE " & sFilter
 
-            Call Fill_U(sSQL)
+            OK = Fill_U(sSQL)
+            Fill = OK
 
         Catch ex As Exception
             Call WriteErrorLog(ex.Message & " " & ex.StackTrace)

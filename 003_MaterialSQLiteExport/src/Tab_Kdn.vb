@@ -1,7 +1,7 @@
 Partial Public Class Tab_Kdn
     Public Property EOF As Boolean = False
     ''' <summary>
-    ''' insert, update and Get_Count use this name, while Read always queries Kdn.
+    ''' Read, insert, update and Get_Count use this name.
     ''' </summary>
     Public Property TableName As String = "Kdn"
     Public Property NoMatch As Boolean = False
@@ -41,12 +41,12 @@ Partial Public Class Tab_Kdn
             ' connection, a failed query or no row all leave it True.
             NoMatch = True
 
-            Dim conn As MySql.Data.MySqlClient.MySqlConnection = GetNewConnByTable("Kdn")
+            Dim conn As MySql.Data.MySqlClient.MySqlConnection = GetNewConnByTable(TableName)
 
             If Not IsNothing(conn) Then
                 Using conn
 
-                    Dim sqlQuery As String = "SELECT * FROM Kdn WHERE Nr = " & Nr & ""
+                    Dim sqlQuery As String = "SELECT * FROM " & TableName & " WHERE Nr = " & Nr & ""
 
                     Using cmd As New MySql.Data.MySqlClient.MySqlCommand(sqlQuery, conn)
                         Try
@@ -123,6 +123,7 @@ Partial Public Class Tab_Kdn
                             cmd.ExecuteScalar()
 
                             conn.Close()
+                            insert = True
                         Catch ex As Exception
                             ' The connection may already be closed if Open itself failed, so it is
                             ' closed only when still open.
@@ -142,10 +143,6 @@ Partial Public Class Tab_Kdn
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
             cWSLog.WriteLog("", LogProcedure, "", 1, ex.Message, ex.StackTrace)
         End Try
-        ' The result is NoMatch, not the outcome of the INSERT: after a Read that found no row it
-        ' returns False even when the row was written. A failed command returns False through Exit
-        ' Function instead.
-        insert = (NoMatch = False)
     End Function
 
     Function update() As Boolean
@@ -156,11 +153,9 @@ Partial Public Class Tab_Kdn
             If Not IsNothing(conn) Then
                 Using conn
 
-                    ' Fax, MwSt, KzMwStAnwenden and ArtikelTreeID are not in the SET list, so
-                    ' their stored values stay unchanged. Nr is set to the same value it is
-                    ' matched on, so the key never moves.
+                    ' Nr is set to the same value it is matched on, so the key never moves.
                     Dim sqlQuery As String = "UPDATE " & TableName & " SET " & _
-                                            " Nr=@Nr, Matchcode=@Matchcode, Anrede=@Anrede, Name1=@Name1, Name2=@Name2, Name3=@Name3, Straße=@Strasse, `S-PLZ`=@SPLZ, `S-Ort`=@SOrt, Ansprechpartner=@Ansprechpartner, Briefanrede=@Briefanrede, Tel1=@Tel1, Tel2=@Tel2, Tel3=@Tel3, Tel4=@Tel4, Bemerkungen=@Bemerkungen, Hinweis=@Hinweis " & _
+                                            " Nr=@Nr, Matchcode=@Matchcode, Anrede=@Anrede, Name1=@Name1, Name2=@Name2, Name3=@Name3, Straße=@Strasse, `S-PLZ`=@SPLZ, `S-Ort`=@SOrt, Ansprechpartner=@Ansprechpartner, Briefanrede=@Briefanrede, Tel1=@Tel1, Tel2=@Tel2, Tel3=@Tel3, Tel4=@Tel4, Fax=@Fax, Bemerkungen=@Bemerkungen, Hinweis=@Hinweis, MwSt=@MwSt, KzMwStAnwenden=@KzMwStAnwenden, ArtikelTreeID=@ArtikelTreeID " & _
                                             " WHERE Nr = @Nr"
 
                     Using cmd As New MySql.Data.MySqlClient.MySqlCommand(sqlQuery, conn)
@@ -180,13 +175,17 @@ Partial Public Class Tab_Kdn
                         cmd.Parameters.AddWithValue("@Tel2", c_left(Tel2, 50))
                         cmd.Parameters.AddWithValue("@Tel3", c_left(Tel3, 50))
                         cmd.Parameters.AddWithValue("@Tel4", c_left(Tel4, 50))
+                        cmd.Parameters.AddWithValue("@Fax", c_left(Fax, 50))
                         cmd.Parameters.AddWithValue("@Bemerkungen", Bemerkungen)
                         cmd.Parameters.AddWithValue("@Hinweis", Hinweis)
+                        cmd.Parameters.AddWithValue("@MwSt", MwSt)
+                        cmd.Parameters.AddWithValue("@KzMwStAnwenden", KzMwStAnwenden)
+                        cmd.Parameters.AddWithValue("@ArtikelTreeID", ArtikelTreeID)
 
                         Try
                             conn.Open()
 
-                            cmd.ExecuteScalar()
+                            update = cmd.ExecuteNonQuery() > 0
 
                             conn.Close()
                         Catch ex As Exception
@@ -206,9 +205,6 @@ Partial Public Class Tab_Kdn
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
             cWSLog.WriteLog("", LogProcedure, "", 1, ex.Message, ex.StackTrace)
         End Try
-        ' As with insert, this reflects the last Read via NoMatch. A successful UPDATE that
-        ' matched no row still returns True if NoMatch is False.
-        update = (NoMatch = False)
     End Function
 
 

@@ -20,13 +20,15 @@ Public Class Tab_KdnList
         Try
             OK = False
             Items.Clear()
+            count = 0
             Dim sSQL As String
             sSQL = "SELECT `Nr`, `Matchcode`, `Anrede`, `Name1`, `Name2`, `Name3`, `Straße`, `S-PLZ`, `S-Ort`, `Ansprechpartner`, `Briefanrede`, " +
                 "`Tel1`, `Tel2`, `Tel3`, `Tel4`, `Fax`, `Bemerkungen`, `Hinweis`, " +
                 "`MwSt`, `KzMwStAnwenden`, `ArtikelTreeID`  " +
                 "FROM Kdn  " +
                 "WHERE " & sFilter
-            Fill_U(sSQL)
+            bOK = Fill_U(sSQL)
+            OK = bOK
         Catch ex As Exception
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
             cWSLog.WriteLog(, sFunk, , 1, ex.Message, ex.StackTrace)

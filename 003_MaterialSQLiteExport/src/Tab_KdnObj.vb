@@ -6,7 +6,7 @@
 Public Class Tab_KdnObj
 
     ''' <summary>
-    ''' True after a Read that found no row or failed; insert and update return its negation.
+    ''' True after a Read that found no row or failed.
     ''' </summary>
     Public Property NoMatch As Boolean = False
 
@@ -105,13 +105,11 @@ Public Class Tab_KdnObj
         Dim sFuncName As String = "Function Tab_KdnObj.Read " & _KundenNr & ", " & _Objekt
 
         Try
-            ' Converts the string to Integer; if this throws, NoMatch keeps its earlier value and
-            ' that value is returned.
+            ' Set first so that a customer number that is not a number, a missing connection, a
+            ' failed open or an empty result all return False.
+            NoMatch = True
             KundenNr = _KundenNr
             Objekt = _Objekt
-            ' Set before the query so that a missing connection, a failed open or an empty result
-            ' all return False.
-            NoMatch = True
             Dim _dbConnection As MySql.Data.MySqlClient.MySqlConnection = GetNewConnByTable(TableName)
             If Not IsNothing(_dbConnection) Then
                 Using _dbConnection
@@ -177,8 +175,8 @@ Public Class Tab_KdnObj
     End Function
 
     ''' <summary>
-    ''' Returns False only when opening or executing throws inside the inner block. Otherwise it
-    ''' returns Not NoMatch from the last Read, which for an object that was never read is True.
+    ''' Returns True once the row is written; False when no connection can be had or the statement
+    ''' fails.
     ''' </summary>
     Public Function insert() As Boolean
 
@@ -224,6 +222,7 @@ Public Class Tab_KdnObj
                             ' The result is not used; only a thrown error counts as failure.
                             command.ExecuteScalar()
                             _dbConnection.Close()
+                            Return True
                         Catch ex As Exception
                             ' Closes the connection if the open or the statement failed part-way.
                             ' The Using block disposes it afterwards as well.
@@ -240,13 +239,12 @@ Public Class Tab_KdnObj
             cWSLog.WriteLog("", sFuncName, "", 1, ex.Message, ex.StackTrace)
         End Try
 
-        Return Not NoMatch
+        Return False
 
     End Function
 
     ''' <summary>
-    ''' Returns False only when opening or executing throws inside the inner block. Otherwise it
-    ''' returns Not NoMatch from the last Read.
+    ''' Returns True only when a row with this ObjID was updated.
     ''' </summary>
     Public Function update() As Boolean
 
@@ -278,6 +276,8 @@ Public Class Tab_KdnObj
                                                         "ObjTel2=@ObjTel2, " & _
                                                         "ObjTel3=@ObjTel3, " & _
                                                         "ObjTel4=@ObjTel4, " & _
+                                                        "ObjFax=@ObjFax, " & _
+                                                        "Objwww=@Objwww, " & _
                                                         "ObjBemerkungen=@ObjBemerkungen, " & _
                                                         "ObjHinweis=@ObjHinweis, " & _
                                                         "ObjLaengengrad=@ObjLaengengrad, " & _
@@ -305,16 +305,17 @@ Public Class Tab_KdnObj
                         command.Parameters.AddWithValue("@ObjTel2", c_left(ObjTel2, 50))
                         command.Parameters.AddWithValue("@ObjTel3", c_left(ObjTel3, 50))
                         command.Parameters.AddWithValue("@ObjTel4", c_left(ObjTel4, 50))
+                        command.Parameters.AddWithValue("@ObjFax", c_left(ObjFax, 50))
+                        command.Parameters.AddWithValue("@Objwww", Objwww)
                         command.Parameters.AddWithValue("@ObjBemerkungen", ObjBemerkungen)
                         command.Parameters.AddWithValue("@ObjHinweis", ObjHinweis)
                         command.Parameters.AddWithValue("@ObjLaengengrad", c_left(ObjLaengengrad, 32))
                         command.Parameters.AddWithValue("@ObjBreitengrad", c_left(ObjBreitengrad, 32))
                         Try
                             _dbConnection.Open()
-                            ' The number of affected rows is not checked, so an ObjID that matches
-                            ' no row still counts as success.
-                            command.ExecuteScalar()
+                            Dim iRows As Integer = command.ExecuteNonQuery()
                             _dbConnection.Close()
+                            Return iRows > 0
                         Catch ex As Exception
                             If _dbConnection.State <> ConnectionState.Closed Then _dbConnection.Close()
                             WriteErrorLog(ex.Message & " " & ex.StackTrace)
@@ -329,7 +330,7 @@ Public Class Tab_KdnObj
             cWSLog.WriteLog("", sFuncName, "", 1, ex.Message, ex.StackTrace)
         End Try
 
-        Return Not NoMatch
+        Return False
 
     End Function
 

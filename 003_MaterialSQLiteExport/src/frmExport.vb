@@ -64,9 +64,6 @@ Public Class frmExport
                     ProgressBar1.Minimum = 0
                     ProgressBar1.Maximum = 100
 
-                    ' BackgroundWorker1_Exp_DoWork tests the looser pattern *mat* on the whole
-                    ' path. A customer file in a folder named "format" would therefore start the
-                    ' article export against a file without tables.
                     BackgroundWorker1_Exp.RunWorkerAsync()
 
                 End If
@@ -120,8 +117,8 @@ Public Class frmExport
 
                 ' Counts must be read before the progress bars and the export start. ArtikelCount
                 ' sets ProgressBar1.Maximum, and each count decides when the last partial batch of
-                ' its stage is written. A failed count query is only logged and leaves the count
-                ' at 0.
+                ' its stage is written; rows beyond it are written after the read loop. A failed
+                ' count query is only logged and leaves the count at 0.
                 Get_ArtikelCount_MySQL() 'Artikelanzahl ermitteln
 
                 Get_ArtikelTreeCount_MySQL() 'ArtikelTreeCount ermitteln
@@ -744,6 +741,17 @@ Public Class frmExport
                             End If
 
                         End While
+
+                        ' Rows beyond the count are still in data and are written here.
+                        If insertCount > 0 Then
+
+                            BackgroundWorker2.RunWorkerAsync()
+
+                            While BackgroundWorker2.IsBusy
+                                Threading.Thread.Sleep(50)
+                            End While
+
+                        End If
 
                         data.Dispose()
 
@@ -1380,6 +1388,17 @@ Public Class frmExport
 
                         End While
 
+                        ' Rows beyond the count are still in data and are written here.
+                        If insertCount > 0 Then
+
+                            BackgroundWorker4.RunWorkerAsync()
+
+                            While BackgroundWorker4.IsBusy
+                                Threading.Thread.Sleep(50)
+                            End While
+
+                        End If
+
                         data.Dispose()
 
                         mytransaction.Commit()
@@ -1664,6 +1683,17 @@ Public Class frmExport
 
                         End While
 
+                        ' Rows beyond the count are still in data and are written here.
+                        If insertCount > 0 Then
+
+                            BackgroundWorker6.RunWorkerAsync()
+
+                            While BackgroundWorker6.IsBusy
+                                Threading.Thread.Sleep(50)
+                            End While
+
+                        End If
+
                         data.Dispose()
 
                         mytransaction.Commit()
@@ -1791,7 +1821,7 @@ Public Class frmExport
 
             'BackgroundWorker1 ist für Export der Materialien und
             'Export der Kunden in Arbeit
-            If cEinst.ExpSQLiteDB Like "*mat*" Then
+            If cEinst.ExpSQLiteDB Like "*mat*.db" Then
 
                 ExpArtikel_FromMySQL()
 
@@ -1813,7 +1843,7 @@ Public Class frmExport
     Private Sub BackgroundWorker1_Exp_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles BackgroundWorker1_Exp.RunWorkerCompleted
         Dim FuncName As String = "frm.BackgroundWorker1_RunWorkerCompleted "
         Try
-            If cEinst.ExpSQLiteDB Like "*mat*" Then
+            If cEinst.ExpSQLiteDB Like "*mat*.db" Then
 
                 ProgressBar1.Minimum = 0
                 ' Set here on the UI thread because the tree stage runs on a worker thread and

@@ -279,7 +279,7 @@ Partial Module modDB
         Return retVal
     End Function
     Public Function col_lng(row As DataRow, sCol As String) As Long
-        Dim retVal As Integer = 0
+        Dim retVal As Long = 0
         Try
             retVal = c_lng(row(sCol))
         Catch ex As Exception
@@ -337,7 +337,7 @@ Partial Module modDB
         Return retVal
     End Function
     Public Function col_lng(dr As MySqlDataReader, sCol As String) As Long
-        Dim retVal As Integer = 0
+        Dim retVal As Long = 0
         Try
             retVal = c_lng(dr(sCol))
         Catch ex As Exception

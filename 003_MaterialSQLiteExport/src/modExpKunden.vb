@@ -14,7 +14,7 @@ Module modExpKunden
             ProBar1_Value = 1
             ProBar1_Text = "Daten aufbereiten ..."
             ' The SQLite file is removed first so that the export builds its tables in a fresh
-            ' database. If the delete fails, the export and compression steps are skipped.
+            ' database. If the delete fails, the export, compression and upload steps are skipped.
             Exp = File_Delete(cEinst.ExpSQLiteDB)
             If Exp = False Then
                 hwMsg_OK("Die Datei " & cEinst.ExpSQLiteDB & " konnte nicht neu angelegt werden!")
@@ -43,7 +43,6 @@ Module modExpKunden
 
             End If
 
-            Exp = True
             If Exp = True Then
                 ProBar1_Value = 4
                 ProBar1_Text = "Daten senden ..."

@@ -28,13 +28,15 @@ Public Class Tab_KdnObjList
         Try
             OK = False
             items.Clear()
+            count = 0
 
             ' sFilter goes verbatim after WHERE, so it must be a complete SQL condition; to
             ' read every row pass one that is always true, such as 1=1. Column names
             ' containing ß or a hyphen only parse because of the MySQL backticks.
             Dim SQL = "SELECT `ObjID`, `KundenNr`, `GUID`, `Objekt`, `ObjAnrede`, `ObjBriefanrede`, `ObjMatchcode`, `ObjAnsprechpartner`, `ObjName1`, `ObjName2`, `ObjName3`, `ObjStraße`, `ObjS-PLZ`, `ObjS-Ort`, `ObjTel1`, `ObjTel2`, `ObjTel3`, `ObjTel4`, `ObjFax`, `Objwww`, `ObjBemerkungen`, `ObjHinweis`, `ObjLaengengrad`, `ObjBreitengrad`  FROM KdnObj " & _
                 " WHERE " & sFilter
-            Fill_U(SQL)
+            OK = Fill_U(SQL)
+            Fill = OK
         Catch ex As Exception
             WriteErrorLog(ex, ex.Message & " " & ex.StackTrace)
             cWSLog.WriteLog("", sFunctionName, "", 1, ex.Message, ex.StackTrace)

@@ -24,9 +24,9 @@ Module modGlobals
                 Dim fInfo As New IO.FileInfo(sPath)
                 If fInfo.Exists = True Then
                     ' The limit is 2097152 bytes (2 × 1024 × 1024 = 2 MiB). A larger log is
-                    ' renamed to "yyyy-MM-dd_Error.txt" and a new one is started.
+                    ' renamed to "yyyy-MM-dd_HHmmss_Error.txt" and a new one is started.
                     If fInfo.Length > 2097152 Then
-                        Dim NewFileName As String = fInfo.DirectoryName & "\" & Format(Now(), "yyyy-MM-dd") & "_" & fInfo.Name
+                        Dim NewFileName As String = fInfo.DirectoryName & "\" & Format(Now(), "yyyy-MM-dd_HHmmss") & "_" & fInfo.Name
                         fInfo.MoveTo(NewFileName)
                     End If
                 End If
@@ -58,7 +58,7 @@ Module modGlobals
                 Dim fInfo As New IO.FileInfo(sPath)
                 If fInfo.Exists = True Then
                     If fInfo.Length > 2097152 Then
-                        Dim NewFileName As String = fInfo.DirectoryName & "\" & Format(Now(), "yyyy-MM-dd") & "_" & fInfo.Name
+                        Dim NewFileName As String = fInfo.DirectoryName & "\" & Format(Now(), "yyyy-MM-dd_HHmmss") & "_" & fInfo.Name
                         fInfo.MoveTo(NewFileName)
                     End If
                 End If

@@ -61,4 +61,68 @@ Public Class ExpKundenTests
         Assert.Contains("UNIQUE constraint failed: Anlagen.AnlGUID", IO.File.ReadAllText(errorTxt))
         Assert.Equal({"1|Müller GmbH|Haus A|Lüftung|Typ X|42", "2|Schmidt KG|Halle|Heizung|Typ Y|7"}, SQLiteRows(cEinst.ExpSQLiteDB, LinkedRows))
     End Sub
+
+    <Fact>
+    Public Sub The_lists_report_a_successful_Fill()
+        Dim kdn As New Tab_KdnList("Nr = 1")
+        Dim kdnObj As New Tab_KdnObjList("KundenNr = 1")
+        Dim anlagen As New Tab_AnlagenList("ObjID = 10")
+        Dim messwerte As New Tab_AnlagenMesswerteList("AnlID = 100")
+        Dim typen As New Tab_AnlagenTypenList("")
+
+        Assert.True(kdn.OK And kdnObj.OK And anlagen.OK And messwerte.OK And typen.OK)
+        Assert.True(kdn.Fill("Nr = 2") And kdnObj.Fill("KundenNr = 2") And anlagen.Fill("ObjID = 20") And messwerte.Fill("AnlID = 200") And typen.Fill("AnlTypeID = 2"))
+    End Sub
+
+    <Fact>
+    Public Sub Tab_Kdn_insert_and_update_write_every_field_and_report_it()
+        Dim kdn As New Tab_Kdn
+        Assert.Equal("False", kdn.Read(3))
+        kdn.Name1 = "Neu GmbH"
+        kdn.Fax = "030 1"
+        Assert.True(kdn.insert())
+
+        kdn.Fax = "030 2"
+        kdn.MwSt = 7
+        kdn.KzMwStAnwenden = True
+        kdn.ArtikelTreeID = 5
+        Assert.True(kdn.update())
+
+        Dim stored As New Tab_Kdn
+        Assert.Equal("True", stored.Read(3))
+        Assert.Equal({"030 2", "7", "True", "5"}, {stored.Fax, CStr(stored.MwSt), CStr(stored.KzMwStAnwenden), CStr(stored.ArtikelTreeID)})
+        Assert.False((New Tab_Kdn With {.Nr = 99}).update())
+    End Sub
+
+    <Fact>
+    Public Sub Tab_KdnObj_insert_and_update_write_every_field_and_report_it()
+        Dim obj As New Tab_KdnObj("1", "Lager")
+        Assert.True(obj.NoMatch)
+        obj.ObjFax = "030 1"
+        Assert.True(obj.insert())
+
+        Assert.Equal("True", obj.Read("1", "Lager"))
+        obj.ObjFax = "030 2"
+        obj.Objwww = "www.mueller.de"
+        Assert.True(obj.update())
+
+        Dim stored As New Tab_KdnObj("1", "Lager")
+        Assert.Equal({"030 2", "www.mueller.de"}, {stored.ObjFax, stored.Objwww})
+        Assert.False((New Tab_KdnObj With {.ObjID = 99999}).update())
+    End Sub
+
+    <Fact>
+    Public Sub Insert_after_a_Read_that_found_nothing_reports_success()
+        Dim typ As New Tab_AnlagenTypen(99)
+        Assert.True(typ.NoMatch)
+        typ.AnlTypeBez = "Klima"
+        Assert.True(typ.insert())
+
+        Dim messwert As New Tab_AnlagenMesswerte("guid-mess-neu")
+        Assert.True(messwert.NoMatch)
+        messwert.AnlID = 100
+        messwert.Datum = New Date(2026, 4, 1)
+        Assert.True(messwert.insert())
+        Assert.Equal("True", New Tab_AnlagenMesswerte().Read("guid-mess-neu"))
+    End Sub
 End Class

@@ -36,4 +36,16 @@ Public Class ExpSendenTests
         Assert.Contains("Benutzer oder Passwort ist falsch", IO.File.ReadAllText(errorTxt))
         Assert.False(IO.File.Exists(IO.Path.Combine(StandIn.Folder, IO.Path.GetFileName(cEinst.ExpSQLiteZip))))
     End Sub
+
+    <Fact>
+    Public Sub The_program_exports_customers_to_any_other_name_in_a_folder_named_format()
+        Dim folder As String = NewTempFile("format", "")
+        IO.Directory.CreateDirectory(folder)
+        Dim zip As String = IO.Path.Combine(folder, "kunden_" & Guid.NewGuid.ToString("N") & ".zip")
+
+        RunProgram(New Dictionary(Of String, String) From {
+            {"ExpSQLiteDB", IO.Path.Combine(folder, "kunden.sqlite")}, {"ExpSQLiteZip", zip}, {"WS_URL", StandInFixture.Url}})
+
+        Assert.Contains("Info=Adressen", StandIn.WaitFor("FileName=" & IO.Path.GetFileName(zip)))
+    End Sub
 End Class

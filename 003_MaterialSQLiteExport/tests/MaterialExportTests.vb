@@ -65,4 +65,13 @@ Public Class MaterialExportTests
 
         Assert.Equal({"50003"}, SQLiteRows(IO.Path.Combine(ExportFolder, DbName & ".db"), "SELECT COUNT(*) FROM artikel"))
     End Sub
+
+    <Fact>
+    Public Sub A_link_row_that_the_count_misses_is_written()
+        MySqlExec(cEinst.MySQL_DB_Material, "INSERT INTO ArtikelTreeArtikel (NodeID, IdentNr) VALUES (@p0, @p1)", DBNull.Value, "A3")
+
+        RunMaterialExport("")
+
+        Assert.Equal({"0|A3", "1|A2", "2|A1"}, SQLiteRows(IO.Path.Combine(ExportFolder, DbName & ".db"), "SELECT ArtikelTreeID, IdentNr FROM artikeltreeartikel ORDER BY ArtikelTreeID"))
+    End Sub
 End Class
