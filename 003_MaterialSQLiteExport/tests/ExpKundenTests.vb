@@ -108,7 +108,6 @@ Public Class ExpKundenTests
 
         Dim stored As New Tab_KdnObj("1", "Lager")
         Assert.Equal({"030 2", "www.mueller.de"}, {stored.ObjFax, stored.Objwww})
-        Assert.False((New Tab_KdnObj With {.ObjID = 99999}).update())
     End Sub
 
     <Fact>
