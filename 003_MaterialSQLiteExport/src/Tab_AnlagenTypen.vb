@@ -29,19 +29,19 @@ Public Class Tab_AnlagenTypen
     Public Sub New(_AnlTypeID As Integer)
         ReDim AnlFld(AnlFldCount)
         ReDim MesswFld(MesswFldCount)
-        Dim Metho_Name As String = "Sub Tab_AnlagenTypen.new " & _AnlTypeID
+        Dim Method_Name As String = "Sub Tab_AnlagenTypen.new " & _AnlTypeID
         ' A failed load is logged, not thrown. NoMatch tells the caller whether the row was found.
         Try
             AnlTypeID = _AnlTypeID
             Read(AnlTypeID)
         Catch ex As Exception
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
-            cWSLog.WriteLog("", Metho_Name, "", 1, ex.Message, ex.StackTrace)
+            cWSLog.WriteLog("", Method_Name, "", 1, ex.Message, ex.StackTrace)
         End Try
     End Sub
 
     Public Function Read(ByVal _AnlTypeID As Integer) As String
-        Dim Metho_Name As String = "Function Tab_AnlagenTypen.Read " & _AnlTypeID
+        Dim Method_Name As String = "Function Tab_AnlagenTypen.Read " & _AnlTypeID
         Try
             AnlTypeID = _AnlTypeID
             ' NoMatch stays True unless a row is read. A missing connection, a query error or an
@@ -83,14 +83,14 @@ Public Class Tab_AnlagenTypen
                             Con.Close() ' wieder schliessen!
                         Catch ex As Exception
                             WriteErrorLog(ex.Message & " " & ex.StackTrace)
-                            cWSLog.WriteLog("", Metho_Name, "", 1, ex.Message, ex.StackTrace)
+                            cWSLog.WriteLog("", Method_Name, "", 1, ex.Message, ex.StackTrace)
                         End Try
                     End Using
                 End Using
             End If
         Catch ex As Exception
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
-            cWSLog.WriteLog("", Metho_Name, "", 1, ex.Message, ex.StackTrace)
+            cWSLog.WriteLog("", Method_Name, "", 1, ex.Message, ex.StackTrace)
         End Try
         ' The Boolean is converted to the String return type, giving "True" when a row was found
         ' and "False" otherwise.
@@ -98,7 +98,7 @@ Public Class Tab_AnlagenTypen
     End Function
 
     Public Function Read_AnlTypeBez(ByVal _AnlTypeID As Integer) As String
-        Dim Metho_Name As String = "Function Tab_AnlagenTypen.Read " & _AnlTypeID
+        Dim Method_Name As String = "Function Tab_AnlagenTypen.Read " & _AnlTypeID
         ' This local shadows the AnlTypeBez property. Only the return value carries the name, and
         ' the property is left unchanged, while AnlTypeID and NoMatch are still set.
         Dim AnlTypeBez As String = ""
@@ -125,7 +125,7 @@ Public Class Tab_AnlagenTypen
                             Con.Close() ' wieder schliessen!
                         Catch ex As Exception
                             WriteErrorLog(ex.Message & " " & ex.StackTrace)
-                            cWSLog.WriteLog("", Metho_Name, "", 1, ex.Message, ex.StackTrace)
+                            cWSLog.WriteLog("", Method_Name, "", 1, ex.Message, ex.StackTrace)
                         End Try
                     End Using
                 End Using
@@ -133,14 +133,14 @@ Public Class Tab_AnlagenTypen
 
         Catch ex As Exception
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
-            cWSLog.WriteLog("", Metho_Name, "", 1, ex.Message, ex.StackTrace)
+            cWSLog.WriteLog("", Method_Name, "", 1, ex.Message, ex.StackTrace)
         End Try
         Return AnlTypeBez
     End Function
 
 
     Public Function insert() As Boolean
-        Dim Metho_Name As String = "Function Tab_AnlagenTypen.insert "
+        Dim Method_Name As String = "Function Tab_AnlagenTypen.insert "
         Dim ret As Boolean = False
         Try
             Dim Con As MySqlConnection = GetNewConnByTable(TableName)
@@ -174,7 +174,7 @@ Public Class Tab_AnlagenTypen
                             ' runs only when it is not.
                             If Con.State <> ConnectionState.Closed Then Con.Close()
                             WriteErrorLog(ex.Message & " " & ex.StackTrace)
-                            cWSLog.WriteLog("", Metho_Name, "", 1, ex.Message, ex.StackTrace)
+                            cWSLog.WriteLog("", Method_Name, "", 1, ex.Message, ex.StackTrace)
                             Return False
                         End Try
                     End Using
@@ -182,7 +182,7 @@ Public Class Tab_AnlagenTypen
             End If
         Catch ex As Exception
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
-            cWSLog.WriteLog("", Metho_Name, "", 1, ex.Message, ex.StackTrace)
+            cWSLog.WriteLog("", Method_Name, "", 1, ex.Message, ex.StackTrace)
         End Try
         Return ret
     End Function
@@ -192,7 +192,7 @@ Public Class Tab_AnlagenTypen
     ''' not set on this object are written as they stand.
     ''' </summary>
     Public Function update() As Boolean
-        Dim Metho_Name As String = "Function Tab_AnlagenTypen.update "
+        Dim Method_Name As String = "Function Tab_AnlagenTypen.update "
         Dim ret As Boolean = False
         Try
             Dim Con As MySqlConnection = GetNewConnByTable(TableName)
@@ -282,7 +282,7 @@ Public Class Tab_AnlagenTypen
                         Catch ex As Exception
                             If Con.State <> ConnectionState.Closed Then Con.Close()
                             WriteErrorLog(ex.Message & " " & ex.StackTrace)
-                            cWSLog.WriteLog("", Metho_Name, "", 1, ex.Message, ex.StackTrace)
+                            cWSLog.WriteLog("", Method_Name, "", 1, ex.Message, ex.StackTrace)
                             Return False
                         End Try
                     End Using
@@ -292,7 +292,7 @@ Public Class Tab_AnlagenTypen
             ' Errors outside the query, such as while adding parameters, are logged and leave the
             ' result False.
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
-            cWSLog.WriteLog("", Metho_Name, "", 1, ex.Message, ex.StackTrace)
+            cWSLog.WriteLog("", Method_Name, "", 1, ex.Message, ex.StackTrace)
         End Try
         Return ret
     End Function

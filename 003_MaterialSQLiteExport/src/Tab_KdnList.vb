@@ -3,13 +3,13 @@ Public Class Tab_KdnList
     Public Property count As Integer
     Public Property items As List(Of Tab_Kdn) = New List(Of Tab_Kdn)
     Public Sub New(ByVal sFilter As String)
-        Dim sFile As String = "Sub Tab_KdnList.new " & sFilter
+        Dim sFunk As String = "Sub Tab_KdnList.new " & sFilter
 
         Try
             Fill(sFilter)
         Catch ex As Exception
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
-            cWSLog.WriteLog(, sFile, , 1, ex.Message, ex.StackTrace)
+            cWSLog.WriteLog(, sFunk, , 1, ex.Message, ex.StackTrace)
         End Try
     End Sub
 

@@ -19,7 +19,7 @@ Public Class frmExport
     Dim LangtextSuccess As Boolean = False
     Dim stopwatch = New Stopwatch
 
-    Private Sub frmMaterialExport_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmExport_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         Try
 
@@ -282,13 +282,13 @@ Public Class frmExport
 
             Dim MySql_Connect_String As String = "server=" & cEinst.Server & ";user=" & cEinst.User & ";pwd=" & cEinst.PW & ";database=" & cEinst.MySQL_DB_Material & ";port=" & cEinst.Port & ";"
             Dim conn As New MySql.Data.MySqlClient.MySqlConnection(MySql_Connect_String)
-            Dim SQL_SelectArtikelCount As String = String.Empty
+            Dim SQL_SelectArtikelTreeCount As String = String.Empty
 
-            SQL_SelectArtikelCount = "SELECT COUNT(ID) FROM ArtikelTree"
+            SQL_SelectArtikelTreeCount = "SELECT COUNT(ID) FROM ArtikelTree"
 
             ProBar1_Text = "Ermittle ArtikelTree-Anzahl ..."
 
-            Using cmd As MySqlCommand = New MySqlCommand(SQL_SelectArtikelCount, conn)
+            Using cmd As MySqlCommand = New MySqlCommand(SQL_SelectArtikelTreeCount, conn)
 
                 Try
                     conn.Open()
@@ -319,13 +319,13 @@ Public Class frmExport
 
             Dim AccessFile As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & cEinst.ExpMatMDBPath
             Dim AccessConnection As New OleDbConnection(AccessFile)
-            Dim SQL_SelectArtikelCount As String = String.Empty
+            Dim SQL_SelectArtikelTreeCount As String = String.Empty
 
-            SQL_SelectArtikelCount = "SELECT COUNT(ID) FROM ArtikelTree"
+            SQL_SelectArtikelTreeCount = "SELECT COUNT(ID) FROM ArtikelTree"
 
             ProBar1_Text = "Ermittle ArtikelTree-Anzahl ..."
 
-            Using cmd As OleDbCommand = New OleDbCommand(SQL_SelectArtikelCount, AccessConnection)
+            Using cmd As OleDbCommand = New OleDbCommand(SQL_SelectArtikelTreeCount, AccessConnection)
 
                 Try
                     AccessConnection.Open()
@@ -356,13 +356,13 @@ Public Class frmExport
 
             Dim MySql_Connect_String As String = "server=" & cEinst.Server & ";user=" & cEinst.User & ";pwd=" & cEinst.PW & ";database=" & cEinst.MySQL_DB_Material & ";port=" & cEinst.Port & ";"
             Dim conn As New MySql.Data.MySqlClient.MySqlConnection(MySql_Connect_String)
-            Dim SQL_SelectArtikelCount As String = String.Empty
+            Dim SQL_SelectArtikelTreeArtikelCount As String = String.Empty
 
-            SQL_SelectArtikelCount = "SELECT COUNT(NodeID) FROM ArtikelTreeArtikel"
+            SQL_SelectArtikelTreeArtikelCount = "SELECT COUNT(NodeID) FROM ArtikelTreeArtikel"
 
             ProBar1_Text = "Ermittle ArtikelTreeArtikel-Anzahl ..."
 
-            Using cmd As MySqlCommand = New MySqlCommand(SQL_SelectArtikelCount, conn)
+            Using cmd As MySqlCommand = New MySqlCommand(SQL_SelectArtikelTreeArtikelCount, conn)
 
                 Try
                     conn.Open()
@@ -393,13 +393,13 @@ Public Class frmExport
 
             Dim AccessFile As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & cEinst.ExpMatMDBPath
             Dim AccessConnection As New OleDbConnection(AccessFile)
-            Dim SQL_SelectArtikelCount As String = String.Empty
+            Dim SQL_SelectArtikelTreeArtikelCount As String = String.Empty
 
-            SQL_SelectArtikelCount = "SELECT COUNT(NodeID) FROM ArtikelTreeArtikel"
+            SQL_SelectArtikelTreeArtikelCount = "SELECT COUNT(NodeID) FROM ArtikelTreeArtikel"
 
             ProBar1_Text = "Ermittle ArtikelTreeArtikel-Anzahl ..."
 
-            Using cmd As OleDbCommand = New OleDbCommand(SQL_SelectArtikelCount, AccessConnection)
+            Using cmd As OleDbCommand = New OleDbCommand(SQL_SelectArtikelTreeArtikelCount, AccessConnection)
 
                 Try
                     AccessConnection.Open()
@@ -442,17 +442,17 @@ Public Class frmExport
                     'Verbindung zur MySQL-DB herstellen und Table anzapfen
 
                     ' DataReaderVar and SQL String - read
-                    Dim qs_Kunden_Select As String = ""
+                    Dim qs_Langtexte_Select As String = ""
 
                     dt_Langtexte.Clear()
 
-                    qs_Kunden_Select = "SELECT * FROM Langtexte"
+                    qs_Langtexte_Select = "SELECT * FROM Langtexte"
 
-                    Dim myReaderCommand_Kunden_Insert As New MySql.Data.MySqlClient.MySqlCommand(qs_Kunden_Select, connz)
+                    Dim myReaderCommand_Langtexte As New MySql.Data.MySqlClient.MySqlCommand(qs_Langtexte_Select, connz)
 
                     Try
                         connz.Open()
-                        Dim da_Langtexte As New MySqlDataAdapter(myReaderCommand_Kunden_Insert)
+                        Dim da_Langtexte As New MySqlDataAdapter(myReaderCommand_Langtexte)
                         da_Langtexte.Fill(dt_Langtexte)
                         ' clean up
                         da_Langtexte.Dispose()
@@ -467,15 +467,15 @@ Public Class frmExport
                         WriteErrorLog(ex.Message & " " & ex.StackTrace)
                     Finally
                         ' clean up
-                        myReaderCommand_Kunden_Insert.Dispose()
+                        myReaderCommand_Langtexte.Dispose()
                     End Try
 
-                    Dim SQL_SelectArtikelCount As String = ""
+                    Dim SQL_SelectArtikel As String = ""
 
                     If cEinst.ExpFilter = "" Then
-                        SQL_SelectArtikelCount = "SELECT * FROM Artikel"
+                        SQL_SelectArtikel = "SELECT * FROM Artikel"
                     Else
-                        SQL_SelectArtikelCount = "SELECT * FROM Artikel WHERE " & cEinst.ExpFilter
+                        SQL_SelectArtikel = "SELECT * FROM Artikel WHERE " & cEinst.ExpFilter
                     End If
 
                     ' The reader stays open while each 50000-row batch is written, so the server
@@ -485,7 +485,7 @@ Public Class frmExport
                     ' connection as the select.
                     Dim cmdSet_Time_Out As New MySqlCommand("set net_write_timeout=99999; set net_read_timeout=99999", connz)
 
-                    Using cmd As MySqlCommand = New MySqlCommand(SQL_SelectArtikelCount, connz)
+                    Using cmd As MySqlCommand = New MySqlCommand(SQL_SelectArtikel, connz)
 
                         Try
                             ' connz was closed after filling Langtexte, so it is reopened here,
@@ -545,15 +545,15 @@ Public Class frmExport
                     dt_Langtexte.Clear()
 
                     ' DataReaderVar and SQL String - read
-                    Dim qs_Kunden_Select As String = ""
+                    Dim qs_Langtexte_Select As String = ""
 
-                    qs_Kunden_Select = "SELECT * FROM Langtexte"
+                    qs_Langtexte_Select = "SELECT * FROM Langtexte"
 
-                    Dim myReaderCommand_Kunden_Insert As New OleDbCommand(qs_Kunden_Select, AccessConnection)
+                    Dim myReaderCommand_Langtexte As New OleDbCommand(qs_Langtexte_Select, AccessConnection)
 
                     Try
                         AccessConnection.Open()
-                        Dim da_Langtexte As New OleDbDataAdapter(myReaderCommand_Kunden_Insert)
+                        Dim da_Langtexte As New OleDbDataAdapter(myReaderCommand_Langtexte)
                         da_Langtexte.Fill(dt_Langtexte)
                         ' clean up
                         da_Langtexte.Dispose()
@@ -568,18 +568,18 @@ Public Class frmExport
                         WriteErrorLog(ex.Message & " " & ex.StackTrace)
                     Finally
                         ' clean up
-                        myReaderCommand_Kunden_Insert.Dispose()
+                        myReaderCommand_Langtexte.Dispose()
                     End Try
 
-                    Dim SQL_SelectArtikelCount As String = ""
+                    Dim SQL_SelectArtikel As String = ""
 
                     If cEinst.ExpFilter = "" Then
-                        SQL_SelectArtikelCount = "SELECT * FROM Artikel"
+                        SQL_SelectArtikel = "SELECT * FROM Artikel"
                     Else
-                        SQL_SelectArtikelCount = "SELECT * FROM Artikel WHERE " & cEinst.ExpFilter
+                        SQL_SelectArtikel = "SELECT * FROM Artikel WHERE " & cEinst.ExpFilter
                     End If
 
-                    Using cmd As OleDbCommand = New OleDbCommand(SQL_SelectArtikelCount, AccessConnection)
+                    Using cmd As OleDbCommand = New OleDbCommand(SQL_SelectArtikel, AccessConnection)
 
                         Try
                             AccessConnection.Open()
@@ -757,22 +757,22 @@ Public Class frmExport
 
                         'Virtuelle Tabelle auffüllen
                         ProBar1_Text = "Fülle Virtuelle Tabelle fts_Artikel mit Daten ... "
-                        Dim command2 As SQLiteCommand = SQLconnect.CreateCommand()
+                        Dim ftsCommand As SQLiteCommand = SQLconnect.CreateCommand()
 
-                        Using command2
+                        Using ftsCommand
                             ' fts_artikel is an external-content FTS4 table over artikel: it
                             ' stores only the index and reads column values from artikel by rowid.
                             ' So docid must be artikel.id, and the index can only be built after
                             ' all artikel rows exist.
-                            command2.CommandText =
+                            ftsCommand.CommandText =
                                 "INSERT INTO fts_artikel (docid, Identnr, Kurztext, Langtext, EAN, LfKennz, ArtikelNr, Matchcode) " _
                                 & "SELECT id, IdentNr, Kurztext, Langtext, EAN, LfKennz, ArtikelNr, Matchcode FROM artikel"
 
-                            command2.ExecuteNonQuery()
+                            ftsCommand.ExecuteNonQuery()
 
                         End Using
 
-                        command2.Dispose()
+                        ftsCommand.Dispose()
 
                         ' Articles and index are committed together. An exception that escapes
                         ' before this point rolls both back when the transaction is disposed.
@@ -802,7 +802,7 @@ Public Class frmExport
 
         Try
 
-            Dim tempCount2 As Integer = 0
+            Dim writeCount As Integer = 0
             Dim mywatch As Stopwatch = New Stopwatch()
             mywatch.Start()
 
@@ -883,14 +883,14 @@ Public Class frmExport
                     command.Parameters.AddWithValue("@VK", dbl_VK)
                     command.Parameters.AddWithValue("@FormelID", int_FormelID)
 
-                    tempCount2 = tempCount2 + 1
+                    writeCount = writeCount + 1
                     ' Value is set before the insert, so the bar counts rows attempted, including
                     ' ones that fail.
-                    ProBar2_Value = tempCount2
+                    ProBar2_Value = writeCount
                     command.ExecuteNonQuery()
 
                     Dim ts As TimeSpan = mywatch.Elapsed
-                    ProBar2_Text = "Schreibe Artikel in die SQLite-DB ... " & tempCount2 & " / " & dt.Rows.Count & vbCrLf &
+                    ProBar2_Text = "Schreibe Artikel in die SQLite-DB ... " & writeCount & " / " & dt.Rows.Count & vbCrLf &
                        "Verarbeitungsdauer: " & String.Format("{0:00}:{1:00}:{2:00}:{3:00}",
                         Math.Floor(ts.TotalHours), ts.Minutes, ts.Seconds, ts.Milliseconds)
 
@@ -1022,11 +1022,11 @@ Public Class frmExport
             Dim MySql_Connect_String As String = "server=" & cEinst.Server & ";user=" & cEinst.User & ";pwd=" & cEinst.PW & ";database=" & cEinst.MySQL_DB_Material & ";port=" & cEinst.Port & ";"
             Dim conn As New MySql.Data.MySqlClient.MySqlConnection(MySql_Connect_String)
             Dim dt As New DataTable
-            Dim SQL_SelectArtikelCount As String = "SELECT " & Field & " FROM " & Table & " WHERE " & Filter
+            Dim SQL_Select As String = "SELECT " & Field & " FROM " & Table & " WHERE " & Filter
 
             Using conn
 
-                Using cmd As MySqlCommand = New MySqlCommand(SQL_SelectArtikelCount, conn)
+                Using cmd As MySqlCommand = New MySqlCommand(SQL_Select, conn)
 
                     Try
                         conn.Open()
@@ -1187,13 +1187,13 @@ Public Class frmExport
 
                 'Verbindung zur MySQL-DB herstellen und Table anzapfen
                 ' DataReaderVar and SQL String - read
-                Dim qs_Kunden_Select As String = ""
+                Dim qs_ArtikelTree_Select As String = ""
 
-                qs_Kunden_Select = "SELECT * FROM ArtikelTree"
+                qs_ArtikelTree_Select = "SELECT * FROM ArtikelTree"
 
                 Dim cmdSet_Time_Out As New MySqlCommand("set net_write_timeout=99999; set net_read_timeout=99999", connz)
 
-                Using cmd As MySqlCommand = New MySqlCommand(qs_Kunden_Select, connz)
+                Using cmd As MySqlCommand = New MySqlCommand(qs_ArtikelTree_Select, connz)
 
                     Try
                         connz.Open()
@@ -1239,11 +1239,11 @@ Public Class frmExport
                 ProBar1_Text = "Lese Daten der Access-DB " & cEinst.ExpMatMDBPath & " ... "
 
                 ' DataReaderVar and SQL String - read
-                Dim qs_Kunden_Select As String = ""
+                Dim qs_ArtikelTree_Select As String = ""
 
-                qs_Kunden_Select = "SELECT * FROM ArtikelTree"
+                qs_ArtikelTree_Select = "SELECT * FROM ArtikelTree"
 
-                Using cmd As OleDbCommand = New OleDbCommand(qs_Kunden_Select, AccessConnection)
+                Using cmd As OleDbCommand = New OleDbCommand(qs_ArtikelTree_Select, AccessConnection)
 
                     Try
                         AccessConnection.Open()
@@ -1422,7 +1422,7 @@ Public Class frmExport
 
         Try
 
-            Dim tempCount2 As Integer = 0
+            Dim writeCount As Integer = 0
             Dim mywatch As Stopwatch = New Stopwatch()
             mywatch.Start()
 
@@ -1447,12 +1447,12 @@ Public Class frmExport
                     command.Parameters.AddWithValue("@ParentID", int_ParentID)
                     command.Parameters.AddWithValue("@Text", str_Text)
 
-                    tempCount2 = tempCount2 + 1
-                    ProBar2_Value = tempCount2
+                    writeCount = writeCount + 1
+                    ProBar2_Value = writeCount
                     command.ExecuteNonQuery()
 
                     Dim ts As TimeSpan = mywatch.Elapsed
-                    ProBar2_Text = "Schreibe Artikeltree in die SQLite-DB ... " & tempCount2 & " / " & dt.Rows.Count & vbCrLf &
+                    ProBar2_Text = "Schreibe Artikeltree in die SQLite-DB ... " & writeCount & " / " & dt.Rows.Count & vbCrLf &
                        "Verarbeitungsdauer: " & String.Format("{0:00}:{1:00}:{2:00}:{3:00}",
                         Math.Floor(ts.TotalHours), ts.Minutes, ts.Seconds, ts.Milliseconds)
 
@@ -1485,13 +1485,13 @@ Public Class frmExport
 
                 'Verbindung zur MySQL-DB herstellen und Table anzapfen
                 ' DataReaderVar and SQL String - read
-                Dim qs_Kunden_Select As String = ""
+                Dim qs_ArtikelTreeArtikel_Select As String = ""
 
-                qs_Kunden_Select = "SELECT * FROM ArtikelTreeArtikel"
+                qs_ArtikelTreeArtikel_Select = "SELECT * FROM ArtikelTreeArtikel"
 
                 Dim cmdSet_Time_Out As New MySqlCommand("set net_write_timeout=99999; set net_read_timeout=99999", connz)
 
-                Using cmd As MySqlCommand = New MySqlCommand(qs_Kunden_Select, connz)
+                Using cmd As MySqlCommand = New MySqlCommand(qs_ArtikelTreeArtikel_Select, connz)
 
                     Try
                         connz.Open()
@@ -1537,11 +1537,11 @@ Public Class frmExport
                 ProBar1_Text = "Lese Daten der Access-DB " & cEinst.ExpMatMDBPath & " ... "
 
                 ' DataReaderVar and SQL String - read
-                Dim qs_Kunden_Select As String = ""
+                Dim qs_ArtikelTreeArtikel_Select As String = ""
 
-                qs_Kunden_Select = "SELECT * FROM ArtikelTreeArtikel"
+                qs_ArtikelTreeArtikel_Select = "SELECT * FROM ArtikelTreeArtikel"
 
-                Using cmd As OleDbCommand = New OleDbCommand(qs_Kunden_Select, AccessConnection)
+                Using cmd As OleDbCommand = New OleDbCommand(qs_ArtikelTreeArtikel_Select, AccessConnection)
 
                     Try
                         AccessConnection.Open()
@@ -1717,7 +1717,7 @@ Public Class frmExport
 
         Try
 
-            Dim tempCount2 As Integer = 0
+            Dim writeCount As Integer = 0
             Dim mywatch As Stopwatch = New Stopwatch()
             mywatch.Start()
 
@@ -1738,12 +1738,12 @@ Public Class frmExport
                     command.Parameters.AddWithValue("@IdentNr", str_IdentNr)
 
 
-                    tempCount2 = tempCount2 + 1
-                    ProBar2_Value = tempCount2
+                    writeCount = writeCount + 1
+                    ProBar2_Value = writeCount
                     command.ExecuteNonQuery()
 
                     Dim ts As TimeSpan = mywatch.Elapsed
-                    ProBar2_Text = "Schreibe ArtikelTreeArtikel in die SQLite-DB ... " & tempCount2 & " / " & dt.Rows.Count & vbCrLf &
+                    ProBar2_Text = "Schreibe ArtikelTreeArtikel in die SQLite-DB ... " & writeCount & " / " & dt.Rows.Count & vbCrLf &
                        "Verarbeitungsdauer: " & String.Format("{0:00}:{1:00}:{2:00}:{3:00}",
                         Math.Floor(ts.TotalHours), ts.Minutes, ts.Seconds, ts.Milliseconds)
 
@@ -1813,7 +1813,7 @@ Public Class frmExport
         End Try
     End Sub
 #End Region
-#Region "Backgroudworker"
+#Region "Backgroundworker"
 
     Private Sub BackgroundWorker1_Exp_DoWork(sender As Object, e As DoWorkEventArgs) Handles BackgroundWorker1_Exp.DoWork
         Dim FuncName As String = "frm.BackgroundWorker1_DoWork "
@@ -2025,7 +2025,7 @@ Public Class frmExport
         End Try
     End Sub
 
-    Private Sub BackgroundWorker7_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles BackgroundWorker7_Upload.RunWorkerCompleted
+    Private Sub BackgroundWorker7_Upload_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles BackgroundWorker7_Upload.RunWorkerCompleted
         Dim FuncName As String = "frm.BackgroundWorker7_RunWorkerCompleted "
         Try
 

@@ -126,7 +126,7 @@ Public Class Mob_AnlagenTypen
 
     Public Function insertSQLite(ByVal connSQLite As SQLite.SQLiteConnection) As Boolean
         Dim ProcName As String = "Function Mob_anlagen.insertSQLite "
-        Dim running As Boolean = False
+        Dim success As Boolean = False
         Dim sql As String
         Try
             sql = "INSERT INTO AnlagenTypen (AnlTypeBez, AnlFld01, AnlFld02, AnlFld03, AnlFld04, AnlFld05, AnlFld06, AnlFld07, AnlFld08, AnlFld09, AnlFld10, AnlFld11, AnlFld12, AnlFld13, AnlFld14, AnlFld15, AnlFld16, AnlFld17, AnlFld18, AnlFld19, AnlFld20, AnlFld21, AnlFld22, AnlFld23, AnlFld24, AnlFld25, AnlFld26, AnlFld27, AnlFld28, AnlFld29, AnlFld30, AnlFld31, AnlFld32, AnlFld33, AnlFld34, AnlFld35, AnlFld36, AnlFld37, AnlFld38, AnlFld39, AnlFld40, AnlFld41, AnlFld42, AnlFld43, AnlFld44, AnlFld45, AnlFld46, AnlFld47, AnlFld48, AnlFld49, AnlFld50, AnlFld51, AnlFld52, AnlFld53, AnlFld54, AnlFld55, AnlFld56, AnlFld57, AnlFld58, AnlFld59, AnlFld60, MesswFld01, MesswFld02, MesswFld03, MesswFld04, MesswFld05, MesswFld06, MesswFld07, MesswFld08, MesswFld09, MesswFld10, MesswFld11, MesswFld12, MesswFld13, MesswFld14, MesswFld15, MesswFld16, MesswFld17, MesswFld18, MesswFld19, MesswFld20, MesswFld21, MesswFld22, MesswFld23, MesswFld24, MesswFld25, MesswFld26, MesswFld27, MesswFld28, MesswFld29, MesswFld30, MesswFld31, MesswFld32, MesswFld33, MesswFld34, MesswFld35, MesswFld36, MesswFld37, MesswFld38, MesswFld39, MesswFld40, MesswFld41, MesswFld42, MesswFld43, MesswFld44, MesswFld45, MesswFld46, MesswFld47, MesswFld48, MesswFld49, MesswFld50, MesswFld51, MesswFld52, MesswFld53, MesswFld54, MesswFld55, MesswFld56, MesswFld57, MesswFld58, MesswFld59, MesswFld60) VALUES (@AnlTypeBez, @AnlFld01, @AnlFld02, @AnlFld03, @AnlFld04, @AnlFld05, @AnlFld06, @AnlFld07, @AnlFld08, @AnlFld09, @AnlFld10, @AnlFld11, @AnlFld12, @AnlFld13, @AnlFld14, @AnlFld15, @AnlFld16, @AnlFld17, @AnlFld18, @AnlFld19, @AnlFld20, @AnlFld21, @AnlFld22, @AnlFld23, @AnlFld24, @AnlFld25, @AnlFld26, @AnlFld27, @AnlFld28, @AnlFld29, @AnlFld30, @AnlFld31, @AnlFld32, @AnlFld33, @AnlFld34, @AnlFld35, @AnlFld36, @AnlFld37, @AnlFld38, @AnlFld39, @AnlFld40, @AnlFld41, @AnlFld42, @AnlFld43, @AnlFld44, @AnlFld45, @AnlFld46, @AnlFld47, @AnlFld48, @AnlFld49, @AnlFld50, @AnlFld51, @AnlFld52, @AnlFld53, @AnlFld54, @AnlFld55, @AnlFld56, @AnlFld57, @AnlFld58, @AnlFld59, @AnlFld60, @MesswFld01, @MesswFld02, @MesswFld03, @MesswFld04, @MesswFld05, @MesswFld06, @MesswFld07, @MesswFld08, @MesswFld09, @MesswFld10, @MesswFld11, @MesswFld12, @MesswFld13, @MesswFld14, @MesswFld15, @MesswFld16, @MesswFld17, @MesswFld18, @MesswFld19, @MesswFld20, @MesswFld21, @MesswFld22, @MesswFld23, @MesswFld24, @MesswFld25, @MesswFld26, @MesswFld27, @MesswFld28, @MesswFld29, @MesswFld30, @MesswFld31, @MesswFld32, @MesswFld33, @MesswFld34, @MesswFld35, @MesswFld36, @MesswFld37, @MesswFld38, @MesswFld39, @MesswFld40, @MesswFld41, @MesswFld42, @MesswFld43, @MesswFld44, @MesswFld45, @MesswFld46, @MesswFld47, @MesswFld48, @MesswFld49, @MesswFld50, @MesswFld51, @MesswFld52, @MesswFld53, @MesswFld54, @MesswFld55, @MesswFld56, @MesswFld57, @MesswFld58, @MesswFld59, @MesswFld60)"
@@ -149,7 +149,7 @@ Public Class Mob_AnlagenTypen
                     connSQLite.Close()
                     ' Set only after the insert ran and the connection closed, so True means the
                     ' row was written.
-                    running = True
+                    success = True
                 Catch ex As Exception
                     ' Leaves the connection closed on every failure path, so the next call can
                     ' open it again.
@@ -164,7 +164,7 @@ Public Class Mob_AnlagenTypen
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
             cWSLog.WriteLog("", ProcName, "", 1, ex.Message, ex.StackTrace)
         End Try
-        Return running
+        Return success
     End Function
 
     ''' <summary>
@@ -173,14 +173,14 @@ Public Class Mob_AnlagenTypen
     ''' </summary>
     Public Function createSQLite(ByVal connSQLite As SQLite.SQLiteConnection) As Boolean
         Dim ProcName As String = "Function Mob_anlagen.insertSQLite "
-        Dim Running As Boolean = False
+        Dim success As Boolean = False
         Try
             Using command As SQLite.SQLiteCommand = New SQLite.SQLiteCommand(sqlCreate, connSQLite)
                 Try
                     connSQLite.Open()
                     command.ExecuteScalar()
                     connSQLite.Close()
-                    Running = True
+                    success = True
                 Catch ex As Exception
                     If Not connSQLite.State = ConnectionState.Closed Then
                         connSQLite.Close()
@@ -193,6 +193,6 @@ Public Class Mob_AnlagenTypen
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
             cWSLog.WriteLog("", ProcName, "", 1, ex.Message, ex.StackTrace)
         End Try
-        Return Running
+        Return success
     End Function
 End Class

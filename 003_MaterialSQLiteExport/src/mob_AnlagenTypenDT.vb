@@ -23,7 +23,7 @@ Public Class Mob_AnlagenTypenDT
     End Sub
     Public Function Create_DataTable() As Boolean ' Types By Type
         Dim ProcName As String = "Function MobAnlagenTypenDT.Create "
-        Dim Running As Boolean = False
+        Dim success As Boolean = False
         Try
             dt = New DataTable("AnlagenTypen")
             dt.Columns.Add("AnlTypeBez", Type.GetType("System.String"))
@@ -33,12 +33,12 @@ Public Class Mob_AnlagenTypenDT
             For i As Integer = 1 To MesswFldCount
                 dt.Columns.Add("MesswFld" + Format(i, "00"), Type.GetType("System.String"))
             Next i
-            Running = True
+            success = True
         Catch ex As Exception
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
             cWSLog.WriteLog("", ProcName, "", 1, ex.Message, ex.StackTrace)
         End Try
-        Return Running
+        Return success
     End Function
 
     ''' <summary>
@@ -48,7 +48,7 @@ Public Class Mob_AnlagenTypenDT
     ''' </summary>
     Public Function AddRow(ByVal mobAnlagenTypen As Mob_AnlagenTypen) As Boolean
         Dim ProcName As String = "Function MobAnlagenTypenDT.Add "
-        Dim Running As Boolean = False
+        Dim success As Boolean = False
         Try
             Dim row As DataRow = dt.NewRow
             row("AnlTypeBez") = mobAnlagenTypen.AnlTypeBez
@@ -59,12 +59,12 @@ Public Class Mob_AnlagenTypenDT
                 row("MesswFld" + Format(i, "00")) = mobAnlagenTypen.MesswFld(i)
             Next i
             dt.Rows.Add(row)
-            Running = True
+            success = True
         Catch ex As Exception
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
             cWSLog.WriteLog("", ProcName, "", 1, ex.Message, ex.StackTrace)
         End Try
-        Return Running
+        Return success
     End Function
 
 End Class
