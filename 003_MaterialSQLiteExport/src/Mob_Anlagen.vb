@@ -343,9 +343,7 @@ Public Class Mob_Anlagen
                     connSQLite.Close()
                     OK = True
                 Catch ex As Exception
-                    ' State is a ConnectionState. Closed is 0 and reads as False, so any other
-                    ' state closes the connection.
-                    If connSQLite.State Then connSQLite.Close()
+                    If connSQLite.State <> ConnectionState.Closed Then connSQLite.Close()
                     WriteErrorLog(ex.Message & " " & ex.StackTrace)
                     cWSLog.WriteLog("", prog_Name, "", 1, ex.Message, ex.StackTrace)
                 End Try
@@ -378,7 +376,7 @@ Public Class Mob_Anlagen
                     connSQLite.Close()
                     OK = True
                 Catch ex As Exception
-                    If connSQLite.State Then connSQLite.Close()
+                    If connSQLite.State <> ConnectionState.Closed Then connSQLite.Close()
                     WriteErrorLog(ex.Message & " " & ex.StackTrace)
                     cWSLog.WriteLog("", prog_Name, "", 1, ex.Message, ex.StackTrace)
                 End Try
