@@ -21,7 +21,7 @@ Partial Public Class Tab_Kdn
     Sub New(ByVal _Nr As Integer)
         MyBase.New()
 
-        Dim cFunc As String = "Sub Tab_Kdn.new " & CStr(_Nr)
+        Dim cFunc As String = "Sub Tab_Kdn.new " & _Nr
 
         Try
             Nr = _Nr
@@ -42,7 +42,7 @@ Partial Public Class Tab_Kdn
     End Sub
 
     Public Function Read_MySQL(ByVal _Nr As Integer) As String
-        Dim sFunc As String = "Function Tab_Kdn.Read " & CStr(_Nr)
+        Dim sFunc As String = "Function Tab_Kdn.Read " & _Nr
 
         Try
             Nr = _Nr
@@ -56,7 +56,7 @@ Partial Public Class Tab_Kdn
             If IsNothing(conn) Then
             Else
                 Using conn
-                    Dim sqlString As String = "SELECT * FROM Kdn WHERE Nr = " & CStr(Nr) & ""
+                    Dim sqlString As String = "SELECT * FROM Kdn WHERE Nr = " & Nr & ""
                     Using sqlCmd As MySqlCommand = New MySqlCommand(sqlString, conn)
                         Try
                             conn.Open()
@@ -90,7 +90,7 @@ Partial Public Class Tab_Kdn
     End Function
 
     Public Function Read_Access(ByVal _Nr As Integer) As String
-        Dim sFunc As String = "Function Tab_Kdn.Read " & CStr(_Nr)
+        Dim sFunc As String = "Function Tab_Kdn.Read " & _Nr
 
         Try
             Nr = _Nr
@@ -105,7 +105,7 @@ Partial Public Class Tab_Kdn
             If IsNothing(conn) Then
             Else
                 Using conn
-                    Dim sqlString As String = "SELECT * FROM Kdn WHERE Nr = " & CStr(Nr) & ""
+                    Dim sqlString As String = "SELECT * FROM Kdn WHERE Nr = " & Nr & ""
                     Using sqlCmd As OleDbCommand = New OleDbCommand(sqlString, conn)
                         Try
                             conn.Open()
@@ -239,9 +239,9 @@ Partial Public Class Tab_Kdn
 
                     conn.Close()
                 Catch ex As Exception
-                    ' State 0 is ConnectionState.Closed. The connection is closed here so that the
+                    ' The connection is closed here so that the
                     ' caller also gets it back closed after an error.
-                    If conn.State <> 0 Then
+                    If conn.State <> ConnectionState.Closed Then
                         conn.Close()
                     End If
                     WriteErrorLog(ex.Message & " " & ex.StackTrace)
@@ -280,7 +280,7 @@ Partial Public Class Tab_Kdn
 
                     conn.Close()
                 Catch ex As Exception
-                    If conn.State <> 0 Then
+                    If conn.State <> ConnectionState.Closed Then
                         conn.Close()
                     End If
                     WriteErrorLog(ex.Message & " " & ex.StackTrace)

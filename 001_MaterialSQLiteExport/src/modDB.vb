@@ -293,8 +293,7 @@ Partial Module modDB
             Dim Conn = GetNewConnByTable_Mysql(ConnTable)
             If Not IsNothing(Conn) Then
                 Using Conn
-                    Dim daGroup As New MySqlDataAdapter
-                    daGroup = New MySqlDataAdapter(SQL, Conn)
+                    Dim daGroup As New MySqlDataAdapter(SQL, Conn)
                     Dim dsData As New DataSet("Dataset")
                     ' Fill opens the closed connection itself and closes it again afterwards, so
                     ' no explicit Open is needed.
@@ -320,8 +319,7 @@ Partial Module modDB
             Dim Conn = GetNewConnByTable_Access(ConnTable)
             If Not IsNothing(Conn) Then
                 Using Conn
-                    Dim daGroup As New OleDbDataAdapter
-                    daGroup = New OleDbDataAdapter(SQL, Conn)
+                    Dim daGroup As New OleDbDataAdapter(SQL, Conn)
                     Dim dsData As New DataSet("Dataset")
                     daGroup.Fill(dsData, TableName)
                     DT = dsData.Tables(TableName)

@@ -208,8 +208,7 @@ Public Class frmExport
                     conn.Open()
                     ' MySQL returns COUNT as a 64-bit integer. CInt throws above Int32.MaxValue,
                     ' which is logged and leaves ArtikelCount at 0.
-                    Dim count As Integer = CInt(cmd.ExecuteScalar())
-                    ArtikelCount = count
+                    ArtikelCount = CInt(cmd.ExecuteScalar())
                     conn.Close()
 
                 Catch ex As Exception
@@ -252,8 +251,7 @@ Public Class frmExport
 
                     Try
                         AccessConnection.Open()
-                        Dim count As Integer = CInt(cmd.ExecuteScalar())
-                        ArtikelCount = count
+                        ArtikelCount = CInt(cmd.ExecuteScalar())
                         AccessConnection.Close()
 
                     Catch ex As Exception
@@ -292,8 +290,7 @@ Public Class frmExport
 
                 Try
                     conn.Open()
-                    Dim count As Integer = CInt(cmd.ExecuteScalar())
-                    ArtikelTreeCount = count
+                    ArtikelTreeCount = CInt(cmd.ExecuteScalar())
                     conn.Close()
 
                 Catch ex As Exception
@@ -329,8 +326,7 @@ Public Class frmExport
 
                 Try
                     AccessConnection.Open()
-                    Dim count As Integer = CInt(cmd.ExecuteScalar())
-                    ArtikelTreeCount = count
+                    ArtikelTreeCount = CInt(cmd.ExecuteScalar())
                     AccessConnection.Close()
 
                 Catch ex As Exception
@@ -366,8 +362,7 @@ Public Class frmExport
 
                 Try
                     conn.Open()
-                    Dim count As Integer = CInt(cmd.ExecuteScalar())
-                    ArtikelTreeArtikelCount = count
+                    ArtikelTreeArtikelCount = CInt(cmd.ExecuteScalar())
                     conn.Close()
 
                 Catch ex As Exception
@@ -403,8 +398,7 @@ Public Class frmExport
 
                 Try
                     AccessConnection.Open()
-                    Dim count As Integer = CInt(cmd.ExecuteScalar())
-                    ArtikelTreeArtikelCount = count
+                    ArtikelTreeArtikelCount = CInt(cmd.ExecuteScalar())
                     AccessConnection.Close()
 
                 Catch ex As Exception

@@ -32,9 +32,7 @@ Partial Module modDB
     End Function
 
     Public Function GetNewConn() As MySqlConnection
-        Dim ret As MySqlConnection
-        ret = New MySqlConnection(connection_string)
-        Return ret
+        Return New MySqlConnection(connection_string)
     End Function
 
     ''' <summary>

@@ -226,7 +226,6 @@ Module modExpKunden
                 Dim mobObj As New Mob_AnlagenTypen
 
                 mobObj.AnlTypeBez = tObj.AnlTypeBez
-                mobObj.AnlTypeBez = tObj.AnlTypeBez
 
                 ' Field slots are 1-based. The source object must provide at least AnlFldCount and
                 ' MesswFldCount entries.
@@ -437,7 +436,7 @@ Module modExpKunden
                     ' the call returns. The Using blocks enclose the call for that reason.
                     rInfo.FileByteStream = uploadStream
 
-                    Dim responseb As TransferService.UploadFileResponse = proxy.UploadFile(rInfo)
+                    proxy.UploadFile(rInfo)
 
                     ' The response is not inspected. True means only that the call returned
                     ' without an exception.
