@@ -135,7 +135,6 @@ Partial Public Class Tab_Kdn
 
     Public Function FillFromDataReader_Access(ByVal dr As OleDbDataReader) As Boolean
         Dim sFunc As String = "Function Tab_Kdn.FillFromDataReader "
-        Dim retval As Boolean = False
 
         Try
 
@@ -175,7 +174,6 @@ Partial Public Class Tab_Kdn
 
     Public Function FillFromDataReader_MySQL(ByVal dr As MySqlDataReader) As Boolean
         Dim sFunc As String = "Function Tab_Kdn.FillFromDataReader "
-        Dim retval As Boolean = False
 
         Try
 

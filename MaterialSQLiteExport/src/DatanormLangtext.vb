@@ -150,7 +150,7 @@ Module DatanormLangtext
                         DNLangtext = row2("Langtext").ToString
                     Next
                     If DNLangtext <> "" Then
-                        DNLangtext = DNLangtext & Chr(13) & Chr(10)
+                        DNLangtext = DNLangtext & vbCrLf
                     End If
                 End If
             End If

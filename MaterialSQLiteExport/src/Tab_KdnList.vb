@@ -19,7 +19,7 @@ Public Class Tab_KdnList
 
         Try
             OK = False
-            Items.Clear()
+            items.Clear()
             count = 0
             Dim sSQL As String
             sSQL = "SELECT `Nr`, `Matchcode`, `Anrede`, `Name1`, `Name2`, `Name3`, `Straße`, `S-PLZ`, `S-Ort`, `Ansprechpartner`, `Briefanrede`, " +
@@ -43,9 +43,9 @@ Public Class Tab_KdnList
             Dim dt As DataTable
             dt = New DataTable
             If DT_FromSQL(dt, SQL, "Kdn", "Kdn") Then
-                Count = 0
+                count = 0
                 For Each r In dt.Rows
-                    Count += 1
+                    count += 1
                     Dim Tab As New Tab_Kdn
                     Tab.Nr = c_int(r("Nr"))
                     Tab.Matchcode = c_str(r("Matchcode"))
@@ -68,7 +68,7 @@ Public Class Tab_KdnList
                     Tab.MwSt = c_dbl(r("MwSt"))
                     Tab.KzMwStAnwenden = c_bool(r("KzMwStAnwenden"))
                     Tab.ArtikelTreeID = c_int(r("ArtikelTreeID"))
-                    Items.Add(Tab)
+                    items.Add(Tab)
                 Next
                 bOK = True
             End If

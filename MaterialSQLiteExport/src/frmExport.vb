@@ -622,7 +622,7 @@ Public Class frmExport
                 ' values copy by name without conversion. This stage adds to data without clearing
                 ' its columns, so it has to be the first one to use data.
                 For Each row As DataRow In dt.Rows
-                    Dim columnName As String = row.Field(Of [String])("ColumnName")
+                    Dim columnName As String = row.Field(Of String)("ColumnName")
                     Dim columnType As Type = row.Field(Of Type)("DataType")
                     data.Columns.Add(columnName, columnType)
                 Next
@@ -1286,7 +1286,7 @@ Public Class frmExport
                 Dim dt As System.Data.DataTable = dr.GetSchemaTable()
 
                 For Each row As DataRow In dt.Rows
-                    Dim columnName As String = row.Field(Of [String])("ColumnName")
+                    Dim columnName As String = row.Field(Of String)("ColumnName")
                     Dim columnType As Type = row.Field(Of Type)("DataType")
                     data.Columns.Add(columnName, columnType)
                 Next
@@ -1581,7 +1581,7 @@ Public Class frmExport
                 data.Columns.Clear()
                 data.Clear()
                 For Each row As DataRow In dt.Rows
-                    Dim columnName As String = row.Field(Of [String])("ColumnName")
+                    Dim columnName As String = row.Field(Of String)("ColumnName")
                     Dim columnType As Type = row.Field(Of Type)("DataType")
                     data.Columns.Add(columnName, columnType)
                 Next
@@ -1800,7 +1800,7 @@ Public Class frmExport
 
             End Using
 
-            stopwatch.stop()
+            stopwatch.Stop()
 
         Catch ex As Exception
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
