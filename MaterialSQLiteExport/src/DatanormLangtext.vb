@@ -247,15 +247,15 @@ Module DatanormLangtext
     ''' pairs are stripped, so "abc" &amp; vbCrLf &amp; vbCrLf gives "abc".
     ''' </summary>
     Public Function str_Trim(s As Object) As Object
-        Dim strin As String
-        strin = RTrim(s)
-        Do While Right(strin, 2) = vbLf & vbCr
-            strin = Left(strin, Len(strin) - 2)
+        Dim trimmed As String
+        trimmed = RTrim(s)
+        Do While Right(trimmed, 2) = vbLf & vbCr
+            trimmed = Left(trimmed, Len(trimmed) - 2)
         Loop
-        Do While Right(strin, 2) = vbCrLf
-            strin = Left(strin, Len(strin) - 2)
+        Do While Right(trimmed, 2) = vbCrLf
+            trimmed = Left(trimmed, Len(trimmed) - 2)
         Loop
-        Return strin
+        Return trimmed
     End Function
 
     ''' <summary>
